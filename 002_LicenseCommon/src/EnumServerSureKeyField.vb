@@ -1,0 +1,9 @@
+''' <summary>
+''' Fields are numbered 0 to 3 in declared order, so reordering them changes their numbers.
+''' </summary>
+Public Enum EnumServerSureKeyField
+	PKSureKey
+	CustomerName
+	FKKeyset
+	KeyValue
+End Enum

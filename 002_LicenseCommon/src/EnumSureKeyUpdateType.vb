@@ -1,0 +1,9 @@
+''' <summary>
+''' CustomerName is 0, so an unset update type selects it.
+''' </summary>
+Public Enum EnumSureKeyUpdateType
+	CustomerName
+	ViolationLimit
+	TrialExpires
+	IsRevoked
+End Enum
