@@ -7,4 +7,7 @@ Public Enum EnumInvalidateUsageAgainstServerResult
 	''' </summary>
 	[NotFoundOnServer] = 3
 	[InvalidKey] = 4
+	UndecipherableSuretyPresent
+	InstallKeyAlreadyInUsage
+	InstallKeyRecalled
 End Enum

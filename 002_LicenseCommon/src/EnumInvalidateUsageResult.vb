@@ -5,4 +5,6 @@ Public Enum EnumInvalidateUsageResult
 	[Ok] = EnumValidateResult.Ok
 	[NotFoundOnServer] = EnumValidateResult.Violation
 	[InvalidKey] = EnumValidateResult.InvalidKey
+	UndecipherableSuretyPresent
+	InstallKeyAlreadyInUsage
 End Enum

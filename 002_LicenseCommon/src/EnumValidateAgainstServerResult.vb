@@ -11,4 +11,8 @@ Public Enum EnumValidateAgainstServerResult
 	Failed = 5
 	NotEnoughIdentifiers
 	PreValidateFailure
+	IncompleteRequest
+	ServerSuretyRevision
+	ServerVersionMissmatch
+	InstallKeyExpired
 End Enum

@@ -49,9 +49,9 @@ Public Class TransferObjectHasher
       Dim sb As New StringBuilder()
       Dim childIterator As IEnumerator
 
-      ' A Signature element and its whole subtree add nothing, so changes inside it never affect
-      ' the hash.
-      If node.Name = "Signature" Then
+      ' A Signature or ValidationCode element and its whole subtree add nothing, so the stamp
+      ' never feeds its own hash and changes inside a signature never affect it.
+      If node.Name = "Signature" OrElse node.Name = "ValidationCode" Then
 
          Return String.Empty
 

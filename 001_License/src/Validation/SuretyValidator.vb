@@ -52,7 +52,7 @@ Friend Class SuretyValidator
      suretydoc.DocumentElement)
 
     ' create a hasher
-    Dim codehasher As New Hasher(EnumHashSize.Hash160)
+    Dim codehasher As New Hasher(EnumHashSize.SHA1)
 
     ' compute the hash
     surety.ValidationCode = codehasher.ComputeHashWithSalt( _
@@ -147,7 +147,7 @@ Friend Class SuretyValidator
      suretydoc.DocumentElement)
 
     ' create a hasher
-    Dim surityhash As New Hasher(EnumHashSize.Hash160)
+    Dim surityhash As New Hasher(EnumHashSize.SHA1)
 
     ' create a hash decrypter
     Dim suretyencrypter As New Crypter(_hashCode, _

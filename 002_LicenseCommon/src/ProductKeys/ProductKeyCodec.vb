@@ -5,7 +5,7 @@ Imports System.Text
 Namespace Global.ProductKeys
     Friend Class ProductKeyCodec
         Implements sROQ9URmmaxc9JOAXT.IGuidEncoder
-        Private Shared keyAlphabet As String = "BCDFGHJKLNPQRSTVWYZ"
+        Private Shared keyAlphabet As String = "BCDFGHJKLNPQRSTVWYZMX23456789AEU"
 
         Private insertBlocks As Generic.List(Of String)
 

@@ -105,7 +105,7 @@ Partial Public NotInheritable Class Api
         Dim result As EnumApiResult = DirectCast([Enum].Parse(GetType(EnumApiResult), processorResponse.ResponseResult), EnumApiResult)
 
         Select Case result
-            Case EnumApiResult.SystemError
+            Case EnumApiResult.Failed
                 Throw New InstallKeyException("The API has returned a generic type system error.  This is likely an error with the server.")
             Case EnumApiResult.ApiError
                 ' For ApiError, the server's detail text from ResponseContent is appended to the
@@ -142,7 +142,7 @@ Partial Public NotInheritable Class Api
         ' This is a primary-key lookup: one Equal filter with Limit 1 and properties included, so
         ' at most one keyset comes back.
         Dim content As New ReadKeysetsContent
-        content.Filters.Add(New KeysetFilter(EnumServerKeysetField.PKKeyset, EnumServerFilterType.Equal, pkKeyset))
+        content.Filters.Add(New KeysetFilter(EnumServerKeysetField.PKKeyset, EnumServerFilterType.Equals, pkKeyset))
         content.Skip = 0
         content.Limit = 1
         content.ReturnProperties = True
@@ -165,7 +165,7 @@ Partial Public NotInheritable Class Api
     Public Function ReadKeyset(keysetName As String) As ApiKeyset
         Dim content As New ReadKeysetsContent
         ' If several keysets match the name, only the first one the server returns is used.
-        content.Filters.Add(New KeysetFilter(EnumServerKeysetField.KeysetName, EnumServerFilterType.Equal, keysetName))
+        content.Filters.Add(New KeysetFilter(EnumServerKeysetField.Name, EnumServerFilterType.Equals, keysetName))
         content.Skip = 0
         content.Limit = 1
         content.ReturnProperties = True
@@ -257,14 +257,14 @@ Partial Public NotInheritable Class Api
                     Throw New InstallKeyException("Incorrect Filter Value Type specified for filter on " & f.FilterOn.ToString())
                 Else
                     Select Case f.FilterType
-                        Case EnumServerFilterType.Equal, EnumServerFilterType.NotEqual
+                        Case EnumServerFilterType.Equals, EnumServerFilterType.NotEquals
                             ' ok
                         Case Else
                             Throw New InstallKeyException("Invalid filter of type " & f.FilterType.ToString & " for filter on " & f.FilterOn.ToString())
                     End Select
                 End If
 
-            Case EnumServerKeysetField.KeysetName
+            Case EnumServerKeysetField.Name
                 If (f.FilterValue.GetType() IsNot GetType(String)) Then
                     Throw New InstallKeyException("Incorrect Filter Value Type specified for filter on " & f.FilterOn.ToString())
                 End If
@@ -373,7 +373,7 @@ Partial Public NotInheritable Class Api
     ''' <param name="pkSureKey">The SureKey primary key.</param>
     ''' <param name="trialExpiresDate">The new trial expiration date. Null indicates the product does not expire.</param>
     Public Sub UpdateSureKeyTrialExpiresDate(pkSureKey As Integer, trialExpiresDate As DateTime?)
-        UpdateSureKey(pkSureKey, EnumSureKeyUpdateType.TrialExpiresDate, trialExpiresDate)
+        UpdateSureKey(pkSureKey, EnumSureKeyUpdateType.TrialExpires, trialExpiresDate)
     End Sub
 
     ''' <summary>
@@ -470,7 +470,7 @@ Partial Public NotInheritable Class Api
         Dim content As New ReadSureKeysContent
         ' The lookup uses a single Equal filter on the primary key with Limit 1, so at most one
         ' SureKey is returned.
-        content.Filters.Add(New SureKeyFilter(EnumServerSureKeyField.PKSureKey, EnumServerFilterType.Equal, pkSureKey))
+        content.Filters.Add(New SureKeyFilter(EnumServerSureKeyField.PKSureKey, EnumServerFilterType.Equals, pkSureKey))
         content.Skip = 0
         content.Limit = 1
         content.ReturnProperties = True
@@ -590,12 +590,12 @@ Partial Public NotInheritable Class Api
                 If (f.FilterValue.GetType() IsNot GetType(String)) Then
                     Throw New InstallKeyException("Incorrect Filter Value Type specified for filter on " & f.FilterOn.ToString())
                 End If
-            Case EnumServerSureKeyField.PKKeyset, EnumServerSureKeyField.PKSureKey
+            Case EnumServerSureKeyField.FKKeyset, EnumServerSureKeyField.PKSureKey
                 If (f.FilterValue.GetType() IsNot GetType(Integer)) Then
                     Throw New InstallKeyException("Incorrect Filter Value Type specified for filter on " & f.FilterOn.ToString())
                 Else
                     Select Case f.FilterType
-                        Case EnumServerFilterType.Equal, EnumServerFilterType.NotEqual
+                        Case EnumServerFilterType.Equals, EnumServerFilterType.NotEquals
                             ' ok
                         Case Else
                             Throw New InstallKeyException("Invalid filter of type " & f.FilterType.ToString & " for filter on " & f.FilterOn.ToString())

@@ -58,7 +58,7 @@ Public Class ClientSideValidator
 		m_LockFactor = Nothing
 		m_Keyset = Nothing
 
-		Dim h = New Hasher(EnumHashSize.Big)
+		Dim h = New Hasher(EnumHashSize.SHA512)
 		Dim hashMatches As Boolean
 
 		Try
@@ -270,7 +270,7 @@ Public Class ClientSideValidator
 		m_IsValidated = Nothing
 
 		If Not DoesKeyMatchKeyset(sureKey) Then
-			Return EnumValidateResult.InstallKeyInvalid
+			Return EnumValidateResult.InvalidKey
 		End If
 
 		Dim g As String
@@ -286,11 +286,11 @@ Public Class ClientSideValidator
 		Select Case DirectCast([Enum].Parse(GetType(EnumValidateAgainstServerResult), q.ResponseResult), EnumValidateAgainstServerResult)
 			Case EnumValidateAgainstServerResult.IncompleteRequest
 				Throw New InstallKeyException("ValidateAgainstServer request is incomplete.")
-			Case EnumValidateAgainstServerResult.ServerSideException
+			Case EnumValidateAgainstServerResult.Failed
 				Throw New InstallKeyException("ServerSideException: " + q.ResponseContent)
-			Case EnumValidateAgainstServerResult.InstallKeyInvalid
-				Return EnumValidateResult.InstallKeyInvalid
-			Case EnumValidateAgainstServerResult.RecalledInstallKey
+			Case EnumValidateAgainstServerResult.InvalidKey
+				Return EnumValidateResult.InvalidKey
+			Case EnumValidateAgainstServerResult.Revoked
 				' Storage is cleared only if it holds something.
 				If RestoreSurety() IsNot Nothing Then
 					' An empty string is stored to clear the surety. DecryptSuretyStorage reads
@@ -298,7 +298,7 @@ Public Class ClientSideValidator
 					PersistSurety(String.Empty)
 				End If
 
-				Return EnumValidateResult.Recalled
+				Return EnumValidateResult.Revoked
 			Case EnumValidateAgainstServerResult.ServerSuretyRevision
 				Return EnumValidateResult.ServerSuretyRevision
 			Case EnumValidateAgainstServerResult.ServerVersionMissmatch
@@ -307,7 +307,7 @@ Public Class ClientSideValidator
 				Return EnumValidateResult.ServerVersionMismatch
 			Case EnumValidateAgainstServerResult.InstallKeyExpired
 				Throw New InstallKeyException("InstallKeyExpired")
-			Case EnumValidateAgainstServerResult.Success
+			Case EnumValidateAgainstServerResult.Ok
 				'Fall through
 			Case Else
 				Throw New NotImplementedException()
@@ -316,19 +316,19 @@ Public Class ClientSideValidator
 		' Only Success reaches this point. Every other case returns or throws inside the Select.
 		ApplyValidatedSurety(q.ResponseContent)
 
-		Return EnumValidateResult.Success
+		Return EnumValidateResult.Ok
 	End Function
 
 	Public Sub ApplyValidatedSurety(ByVal suretyXml As String)
 		Dim f = Surety.DeserializeSurety(suretyXml, m_LockPassword)
 
 		' The client always sends Account_Activated. A response still carrying it is rejected, so
-		' only a surety the server marked Valid is persisted.
+		' only a surety the server marked Ok is persisted.
 		Select Case f.ValidationStatus
 			Case EnumValidationStatus.Account_Activated
 				Throw New InstallKeyException("Surety indicates that it has not been activated.")
 
-			Case EnumValidationStatus.Valid
+			Case EnumValidationStatus.Ok
 				PersistSurety(suretyXml)
 			Case Else
 				Throw New NotImplementedException()
@@ -388,8 +388,8 @@ Public Class ClientSideValidator
 			Case EnumInvalidateUsageAgainstServerResult.InstallKeyRecalled
 				PersistSurety(g)
 				Throw New InstallKeyException(q.ResponseContent)
-			Case EnumInvalidateUsageAgainstServerResult.Success
-				Return EnumInvalidateUsageResult.Success
+			Case EnumInvalidateUsageAgainstServerResult.Ok
+				Return EnumInvalidateUsageResult.Ok
 			Case EnumInvalidateUsageAgainstServerResult.UndecipherableSuretyPresent
 				PersistSurety(g)
 				Return EnumInvalidateUsageResult.UndecipherableSuretyPresent
@@ -456,7 +456,7 @@ Public Class ClientSideValidator
 	Public Function IsTrialExpired(ByVal methodology As EnumIsTrialMethodology) As Boolean
 		Dim f As ServiceTransport.TransferClient(Of ServerTimeTransferObject) = Nothing
 
-		If methodology <> EnumIsTrialMethodology.SystemTime Then
+		If methodology <> EnumIsTrialMethodology.LocalOnly Then
 			' Fails here with InvalidOperationException when no service address is set, before the
 			' validation check runs.
 			f = CreateTransferObject(Of ServerTimeTransferObject)()
@@ -477,11 +477,11 @@ Public Class ClientSideValidator
 		Dim j As [Exception] = Nothing
 
 		Select Case methodology
-			Case EnumIsTrialMethodology.SystemTime
+			Case EnumIsTrialMethodology.LocalOnly
 				l.Add(New SystemTime.SystemClock())
-			Case EnumIsTrialMethodology.ServerTime
+			Case EnumIsTrialMethodology.ServerOnly
 				l.Add(New ServerTime.ServerTimeProvider(currentTimeTransferObject, m_Keyset, m_LockPassword))
-			Case EnumIsTrialMethodology.MinimumOfServerTimeAndLocalTime
+			Case EnumIsTrialMethodology.ServerThenLocal
 				l.Add(New ServerTime.ServerTimeProvider(currentTimeTransferObject, m_Keyset, m_LockPassword))
 				l.Add(New SystemTime.SystemClock())
 			Case Else
@@ -489,7 +489,7 @@ Public Class ClientSideValidator
 		End Select
 
 		' The first clock that returns a time decides the result. A later clock is tried only when
-		' an earlier one throws, so for MinimumOfServerTimeAndLocalTime the system clock is a
+		' an earlier one throws, so for ServerThenLocal the system clock is a
 		' fallback for the server.
 		For Each clock In l
 			Try
