@@ -84,7 +84,7 @@ Public Class LicenseCommonTests
     Assert.Equal(installGuid, factor.ConvertFromInstallKey(key.ToLowerInvariant()))
 
     ' another keyset's factor, a changed letter, a short key
-    Assert.Throws(Of InstallKeyException)(Function() New KeysetFactor("0131045009911300007006010800").ConvertFromInstallKey(key))
+    Assert.Throws(Of InstallKeyException)(Function() New KeysetFactor("0050030106000901120102001000").ConvertFromInstallKey(key))
     Dim changed = key.Substring(0, 3) & If(key(3) = "B"c, "C", "B") & key.Substring(4)
     Assert.Throws(Of InstallKeyException)(Function() factor.ConvertFromInstallKey(changed))
     Assert.Throws(Of InstallKeyException)(Function() factor.ConvertFromInstallKey("BCDFG-HJKLN"))

@@ -11,11 +11,11 @@ Friend Class InstallIdentifierLoader
 
         ' The list is cleared first, so each collection replaces earlier results; every returned
         ' key becomes a "SureKey" identifier.
-        Me.get_Identifiers().Clear()
+        Me.Identifiers.Clear()
 
         For Each key As String In SureKeys
             Dim idfr As New InstallIdentifier("SureKey", key)
-            Me.get_Identifiers().Add(idfr)
+            Me.Identifiers.Add(idfr)
         Next
 
     End Sub

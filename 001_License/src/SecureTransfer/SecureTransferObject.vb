@@ -21,7 +21,7 @@ Namespace SecureTransfer
                 _keyset = value
             End Set
         End Property
-        Public Property Timestamp() As DateTime Implements ISecureTransferObject.Timestamp
+        Public Property Timestamp() As DateTime
             Get
                 Return _timestamp
             End Get
