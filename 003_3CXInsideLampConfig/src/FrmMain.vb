@@ -201,7 +201,7 @@ Public Class FrmMain
     ''' <summary>
     ''' Activate Application
     ''' </summary>
-    Private Sub OnActivate()
+    Friend Sub OnActivate()
 
         'Update data
         UpdateInfoBox()
@@ -404,7 +404,7 @@ Public Class FrmMain
         ' the OK button). This is hack. Do not use for your own dialogs where enter should
         ' automatically trigger OK button.
 
-        Return True
+        Return m.WParam.ToInt32() = Keys.Enter OrElse MyBase.ProcessKeyPreview(m)
 
     End Function
 #End Region

@@ -64,6 +64,7 @@ Public Class Utility
     End Property
     Public Shared ReadOnly Property AppRootPath As String
         Get
+            Return IO.Path.GetDirectoryName(GetType(Utility).Assembly.Location)
         End Get
     End Property
     Public Shared ReadOnly Property Debug As Boolean
