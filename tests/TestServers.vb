@@ -58,8 +58,10 @@ Public Class ScriptedServer
   Public Property Result As String
   Public Property Content As String = "scripted refusal"
   Public Property ResponseName As String
+  Public Property Requests As Integer
 
   Public Function Validate(request As ValidatorRequest) As ValidatorResponse Implements IValidator.Validate
+    Requests += 1
     Return New ValidatorResponse With {.ResponseName = If(ResponseName, request.RequestName), .ResponseResult = Result, .ResponseContent = Content}
   End Function
 
