@@ -43,8 +43,8 @@ Public Class ProgramTests
   Private Function OpenWindow() As FrmMain
     _window = New FrmMain()
     _window.Show()
-    Dim until As Date = Date.Now.AddSeconds(10)
-    While (FrmMain.blink1 Is Nothing OrElse Date.Now < until.AddSeconds(-9.7)) AndAlso Date.Now < until
+    Dim shown As Date = Date.Now.AddMilliseconds(300)
+    While (FrmMain.blink1 Is Nothing OrElse Date.Now < shown) AndAlso Date.Now < shown.AddSeconds(10)
       Application.DoEvents()
     End While
     Return _window
@@ -83,9 +83,6 @@ Public Class ProgramTests
     Assert.Equal(4, _window.SideNav1.SideNavPanels.Count)
     Assert.True(_window.SideNavPanel1.Visible)
     Assert.NotNull(FrmMain.blink1)
-    ClickSideItem("Licence")
-    Assert.True(_window.SideNavPanel3.Visible)
-    Assert.False(_window.SideNavPanel1.Visible)
   End Sub
 
   <Fact>

@@ -54,10 +54,10 @@ Namespace Cryptography
     End Function
 
     Private Function Transform(data As Byte(), encrypting As Boolean) As Byte()
-      Using aes As Aes = Aes.Create()
+      Using algorithm As Aes = Aes.Create()
         Dim iv(15) As Byte
         Array.Copy(_vector, iv, Math.Min(_vector.Length, iv.Length))
-        Using transformer As ICryptoTransform = If(encrypting, aes.CreateEncryptor(_key, iv), aes.CreateDecryptor(_key, iv))
+        Using transformer As ICryptoTransform = If(encrypting, algorithm.CreateEncryptor(_key, iv), algorithm.CreateDecryptor(_key, iv))
           Return transformer.TransformFinalBlock(data, 0, data.Length)
         End Using
       End Using
