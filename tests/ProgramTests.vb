@@ -168,6 +168,11 @@ Public Class ProgramTests
     OpenWindow()
     ClickSideItem("Licence")
     Dim before As Integer = _servers.Answers.Requests
+    Dim wndProc As MethodInfo = GetType(TextBox).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+    For Each typed In "AB" & vbCr
+      wndProc.Invoke(_window.TxtLicensekey, {Message.Create(_window.TxtLicensekey.Handle, &H102, New IntPtr(AscW(typed)), IntPtr.Zero)})
+    Next
+    Assert.Equal("AB", _window.TxtLicensekey.Text)
     _window.TxtLicensekey.Text = "   "
     Assert.Equal({"Type a licence key first."}, Told(AddressOf _window.btnActivate.PerformClick))
     _window.TxtLicensekey.Text = "BCDFG-HJKLN-PQRST-VWYZM-X2345-6789A"
