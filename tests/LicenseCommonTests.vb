@@ -72,6 +72,20 @@ Public Class LicenseCommonTests
     Assert.Equal(elements, RoundTrip(elements))
 
     Assert.Empty(RoundTrip(New XmlDictionary(Of String, String)()))
+    Assert.Equal("", RoundTrip(New XmlDictionary(Of String, String)() From {{"a", Nothing}})("a"))
+
+    ' written under one culture, read under another, at full precision
+    Dim numbers As New XmlDictionary(Of Double, Date)() From {{0.1 + 0.2, New Date(2020, 2, 3, 4, 5, 6, 789)}}
+    Dim serializer As New XmlSerializer(numbers.GetType()), xml As New StringWriter()
+    Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+    Try
+      Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+      serializer.Serialize(xml, numbers)
+      Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+      Assert.Equal(numbers, DirectCast(serializer.Deserialize(New StringReader(xml.ToString())), XmlDictionary(Of Double, Date)))
+    Finally
+      Threading.Thread.CurrentThread.CurrentCulture = culture
+    End Try
   End Sub
 
   <Fact>

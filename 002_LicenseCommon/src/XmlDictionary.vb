@@ -191,8 +191,9 @@ Imports System.Xml.Serialization
 #Region "Private Methods"
 
 	Private Sub Setup()
-		' Save the current thread's culture for use in converting to/from strings
-		mCurrentCulture = Thread.CurrentThread.CurrentCulture
+		' Keys and values are converted to and from strings in the invariant culture, so a
+		' document reads back the same under any thread's culture
+		mCurrentCulture = CultureInfo.InvariantCulture
 
 		' Integer, Double, DateTime, String and every enum implement IConvertible, so these
 		' keys fit in an attribute.
@@ -251,8 +252,8 @@ Imports System.Xml.Serialization
 
 	Private Sub mWriteXml1(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
 		' Write attributes for the key and value
-		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, kvp.Key.ToString())
-		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_ValueAttributeName, kvp.Value.ToString())
+		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, ToXmlString(kvp.Key))
+		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_ValueAttributeName, ToXmlString(kvp.Value))
 	End Sub
 
 	''' <summary>
@@ -270,11 +271,8 @@ Imports System.Xml.Serialization
 		If GetType(TKey).IsEnum Then
 			key = DirectCast([Enum].Parse(GetType(TKey), tempStr), TKey)
 		Else
-			' Parsing uses the culture captured in Setup, while the writers call ToString
-			' under the writing thread's culture. For example, a Double 1.5 written as "1,5"
-			' under a comma-decimal culture only reads back as 1.5 under a culture that also
-			' uses a comma.
-			key = DirectCast(DirectCast(tempStr, IConvertible).ToType(GetType(TKey), mCurrentCulture), TKey)
+			' Parsing uses the invariant culture that the writers use too.
+			key = DirectCast(FromXmlString(tempStr, GetType(TKey)), TKey)
 		End If
 
 		'Deserialize the value
@@ -282,7 +280,7 @@ Imports System.Xml.Serialization
 		If GetType(TValue).IsEnum Then
 			value = DirectCast([Enum].Parse(GetType(TValue), tempStr), TValue)
 		Else
-			value = DirectCast(DirectCast(tempStr, IConvertible).ToType(GetType(TValue), mCurrentCulture), TValue)
+			value = DirectCast(FromXmlString(tempStr, GetType(TValue)), TValue)
 		End If
 
 		' return the keyvaluepair
@@ -291,10 +289,10 @@ Imports System.Xml.Serialization
 
 	Private Sub mWriteXml2(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
 		' Write the attribute for the key
-		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, kvp.Key.ToString())
+		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, ToXmlString(kvp.Key))
 
-		' Write the string for the value (which by the way is it's actual value)
-		writer.WriteString(kvp.Value.ToString())
+		' Write the string for the value (which by the way is it's actual value); Nothing writes an empty item
+		writer.WriteString(ToXmlString(kvp.Value))
 	End Sub
 
 	''' <summary>
@@ -309,16 +307,34 @@ Imports System.Xml.Serialization
 		If GetType(TKey).IsEnum Then
 			key = DirectCast([Enum].Parse(GetType(TKey), tempStr), TKey)
 		Else
-			key = DirectCast(DirectCast(tempStr, IConvertible).ToType(GetType(TKey), mCurrentCulture), TKey)
+			key = DirectCast(FromXmlString(tempStr, GetType(TKey)), TKey)
 		End If
 
 		' Return the key value pair
 		Return New KeyValuePair(Of TKey, TValue)(key, DirectCast(CObj(reader.ReadString()), TValue))
 	End Function
 
+	''' <summary>
+	''' Writes a key or value in mCurrentCulture, doubles and dates at full precision.
+	''' </summary>
+	Private Function ToXmlString(ByVal value As Object) As String
+		If TypeOf value Is Double Then Return DirectCast(value, Double).ToString("R", mCurrentCulture)
+		If TypeOf value Is Single Then Return DirectCast(value, Single).ToString("R", mCurrentCulture)
+		If TypeOf value Is Date Then Return DirectCast(value, Date).ToString("o", mCurrentCulture)
+		Return Convert.ToString(value, mCurrentCulture)
+	End Function
+
+	''' <summary>
+	''' Reads what ToXmlString wrote; a date keeps its kind.
+	''' </summary>
+	Private Function FromXmlString(ByVal text As String, ByVal type As Type) As Object
+		If type Is GetType(Date) Then Return Date.Parse(text, mCurrentCulture, DateTimeStyles.RoundtripKind)
+		Return DirectCast(text, IConvertible).ToType(type, mCurrentCulture)
+	End Function
+
 	Private Sub mWriteXml3(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
 		' Write attributes for key
-		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, kvp.Key.ToString())
+		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, ToXmlString(kvp.Key))
 
 		' Serialize value
 		m_ValueXmlSerializer.Serialize(writer, kvp.Value)
@@ -337,7 +353,7 @@ Imports System.Xml.Serialization
 		If GetType(TKey).IsEnum Then
 			key = DirectCast([Enum].Parse(GetType(TKey), tempStr), TKey)
 		Else
-			key = DirectCast(DirectCast(tempStr, IConvertible).ToType(GetType(TKey), mCurrentCulture), TKey)
+			key = DirectCast(FromXmlString(tempStr, GetType(TKey)), TKey)
 		End If
 
 		' Move past the key element
@@ -398,8 +414,7 @@ Imports System.Xml.Serialization
 	Private m_mWriteXml As WriteEntry
 	Private m_mReadXml As ReadEntry
 	''' <summary>
-	''' This is the culture of the thread that constructed the instance, not the one calling
-	''' ReadXml.
+	''' The invariant culture, whatever the culture of the thread that writes or reads.
 	''' </summary>
 	Private mCurrentCulture As CultureInfo
 
