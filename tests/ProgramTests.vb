@@ -19,6 +19,7 @@ Public Class ProgramTests
   Private ReadOnly _lamp As String = Path.GetTempFileName()
   Private ReadOnly _phoneFolder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
   Private _window As FrmMain
+  Private ReadOnly _cultures As CultureInfo() = {Threading.Thread.CurrentThread.CurrentCulture, Threading.Thread.CurrentThread.CurrentUICulture}
 
   Public Sub New(servers As TestServers)
     _servers = servers
@@ -38,6 +39,8 @@ Public Class ProgramTests
       Next
     End Using
     Environment.SetEnvironmentVariable(_3CXInside.Blink1.Blink1.StateFileVariable, Nothing)
+    Threading.Thread.CurrentThread.CurrentCulture = _cultures(0)
+    Threading.Thread.CurrentThread.CurrentUICulture = _cultures(1)
   End Sub
 
   Private Function OpenWindow() As FrmMain
@@ -124,8 +127,24 @@ Public Class ProgramTests
 
     ClickSideItem("Language")
     _window.ComboLanguage.SelectedItem = _window.da
-    ClickSideItem("Colours")
-    Assert.Equal({"Der blev ikke fundet nogen blink(1)-lampe. Sæt lampen i for at teste farverne."}, Told(AddressOf _window.BtnTestLunch.PerformClick))
+    Assert.Equal("Sluk lampen", _window.Btn_sluk.Text)
+    ClickSideItem("Farver")
+    Dim danish = {"Der blev ikke fundet nogen blink(1)-lampe. Sæt lampen i for at teste farverne."}
+    Assert.Equal(danish, Told(AddressOf _window.BtnTestLunch.PerformClick))
+    _window.Close()
+
+    ' a Danish system starts in Danish (Mono keeps the system's culture in default_current_culture)
+    Dim system As FieldInfo = GetType(CultureInfo).GetField("default_current_culture", BindingFlags.NonPublic Or BindingFlags.Static)
+    Dim was As Object = system.GetValue(Nothing)
+    system.SetValue(Nothing, New CultureInfo("da-DK"))
+    Try
+      OpenWindow()
+      Assert.Same(_window.da, _window.ComboLanguage.SelectedItem)
+      ClickSideItem("Farver")
+      Assert.Equal(danish, Told(AddressOf _window.btnTestLedig.PerformClick))
+    Finally
+      system.SetValue(Nothing, was)
+    End Try
   End Sub
 
   <Fact>

@@ -125,10 +125,10 @@ Public Class FrmMain
             Security.Shutdown()
         End If
 
-        ' This depends on BackgroundWorker1_DoWork having created blink1. The lamp is switched off
+        ' blink1 is Nothing until BackgroundWorker1_DoWork has created it. The lamp is switched off
         ' before its object is disposed.
-        blink1.Off()
-        blink1.Dispose()
+        blink1?.Off()
+        blink1?.Dispose()
 
 
     End Sub
@@ -142,7 +142,7 @@ Public Class FrmMain
     End Sub
     Private Sub SluktoolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles Btn_sluk.Click
 
-        blink1.Off()
+        blink1?.Off()
 
     End Sub
     Private Sub PåtoolStripMenuItem_Click_1(sender As Object, e As EventArgs)
@@ -270,9 +270,9 @@ Public Class FrmMain
     ''' <param name="blue">The blue.</param>
     Private Sub Blink(ByVal id As Integer, ByVal red As Integer, ByVal green As Integer, ByVal blue As Integer)
 
-        ' Detect runs on every test, so a lamp unplugged after start-up gives a message instead of
-        ' a call to Variablerne.PlaySound1.
-        Select Case blink1.Detect()
+        ' Detect runs on every test, so a lamp unplugged after start-up, or a lamp object not yet
+        ' made by BackgroundWorker1, gives a message instead of a call to Variablerne.PlaySound1.
+        Select Case blink1 IsNot Nothing AndAlso blink1.Detect()
 
             Case True
 
@@ -298,7 +298,9 @@ Public Class FrmMain
         ' thread. A Nothing image leaves the icon unchanged.
         Me.Invoke(New MethodInvoker(Sub()
                                         If image IsNot Nothing Then
-                                            Me.Icon = System.Drawing.Icon.FromHandle(New Bitmap(image).GetHicon())
+                                            Using bitmap As New Bitmap(image)
+                                                Me.Icon = System.Drawing.Icon.FromHandle(bitmap.GetHicon())
+                                            End Using
                                         End If
                                     End Sub))
 
@@ -376,9 +378,12 @@ Public Class FrmMain
     ''' </summary>
     ''' <param name="paCulture">The culture.</param>
     Sub SetDefaultThreadCurrentCulture(paCulture As CultureInfo)
-        ' Only the default for CurrentCulture is set here, not the UI culture.
-        ' RecursiveControlLang reads CurrentUICulture.
+        ' The default for new threads, and this thread's cultures, which RecursiveControlLang reads
+        ' to translate the controls.
         CultureInfo.DefaultThreadCurrentCulture = paCulture
+        Thread.CurrentThread.CurrentCulture = paCulture
+        Thread.CurrentThread.CurrentUICulture = paCulture
+        RecursiveControlLang(New ComponentResourceManager(GetType(FrmMain)), Me.Controls)
     End Sub
 
 
@@ -437,12 +442,12 @@ Public Class FrmMain
         BackgroundWorker1.RunWorkerAsync()
 
         ' Select initial language for Interface
-        ComboLanguage.SelectedItem = System.Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
+        ComboLanguage.SelectedItem = ComboLanguage.Items.Cast(Of ComboItem)().FirstOrDefault(Function(item) item.Name = System.Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName)
 
 
         ' The installed OS UI culture sets the default culture after the combo selection made just
         ' above. A name that matches neither check gives en-US.
-        If CultureInfo.InstalledUICulture.EnglishName = "Dansk (Danmark)" Then
+        If CultureInfo.InstalledUICulture.EnglishName = "Danish (Denmark)" Then
 
             'Set language
             'Set Tabel with default language
