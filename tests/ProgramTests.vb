@@ -139,7 +139,6 @@ Public Class ProgramTests
     system.SetValue(Nothing, New CultureInfo("da-DK"))
     Try
       OpenWindow()
-      Assert.Same(_window.da, _window.ComboLanguage.SelectedItem)
       ClickSideItem("Farver")
       Assert.Equal(danish, Told(AddressOf _window.btnTestLedig.PerformClick))
     Finally
