@@ -4,7 +4,7 @@ Imports System.Text
 
 Namespace Global.ProductKeys
     Friend Class ProductKeyCodec
-        Implements sROQ9URmmaxc9JOAXT.IGuidEncoder
+        Implements License.Common.IGuidEncoder
         Private Shared keyAlphabet As String = "BCDFGHJKLNPQRSTVWYZMX23456789AEU"
 
         Private insertBlocks As Generic.List(Of String)
@@ -25,7 +25,7 @@ Namespace Global.ProductKeys
             Next
         End Sub
 
-        Public Function Encode(guid As Guid) As String Implements sROQ9URmmaxc9JOAXT.IGuidEncoder.Encode
+        Public Function Encode(guid As Guid) As String Implements License.Common.IGuidEncoder.Encode
             Dim hasher = New License.Common.Hasher(License.Common.EnumHashSize.FOLD16)
 
             Dim hashstring = (guid.ToString().ToUpperInvariant().Replace("-", ""))
@@ -125,7 +125,7 @@ Namespace Global.ProductKeys
             End Select
         End Function
 
-        Public Function Decode(key As String) As Guid Implements sROQ9URmmaxc9JOAXT.IGuidEncoder.Decode
+        Public Function Decode(key As String) As Guid Implements License.Common.IGuidEncoder.Decode
             Dim sb As New StringBuilder()
 
             '' go through all characters
