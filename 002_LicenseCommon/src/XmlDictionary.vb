@@ -150,10 +150,10 @@ Imports System.Xml.Serialization
 			' container's end tag. A duplicate key makes the base Add throw partway through,
 			' leaving the entries read so far in place.
 			If reader.IsEmptyElement Then
-				kvp = m_mReadXml(reader)
+				kvp = m_ReadEntry(reader)
 				reader.Read()
 			Else
-				kvp = m_mReadXml(reader)
+				kvp = m_ReadEntry(reader)
 				reader.ReadEndElement()
 			End If
 
@@ -179,7 +179,7 @@ Imports System.Xml.Serialization
 			writer.WriteStartElement(EngineConstants.XMLDictionaryOperation_ItemElementName)
 
 			' Serialize property values
-			m_mWriteXml(writer, kvp)
+			m_WriteEntry(writer, kvp)
 
 			' Write the end tag for the entry
 			writer.WriteEndElement()
@@ -193,13 +193,13 @@ Imports System.Xml.Serialization
 	Private Sub Setup()
 		' Keys and values are converted to and from strings in the invariant culture, so a
 		' document reads back the same under any thread's culture
-		mCurrentCulture = CultureInfo.InvariantCulture
+		m_Culture = CultureInfo.InvariantCulture
 
 		' Integer, Double, DateTime, String and every enum implement IConvertible, so these
 		' keys fit in an attribute.
 		Dim keysAreSerializable As Boolean = False
-		Dim types As IList(Of Type) = New List(Of Type)(GetType(TKey).GetInterfaces())
-		If types.Contains(GetType(IConvertible)) Then
+		Dim keyInterfaces As IList(Of Type) = New List(Of Type)(GetType(TKey).GetInterfaces())
+		If keyInterfaces.Contains(GetType(IConvertible)) Then
 			keysAreSerializable = True
 		End If
 		If GetType(TKey) Is GetType(String) Then
@@ -207,8 +207,8 @@ Imports System.Xml.Serialization
 		End If
 
 		Dim valuesAreSerializable As Boolean = False
-		Dim types2 As IList(Of Type) = New List(Of Type)(GetType(TValue).GetInterfaces())
-		If types2.Contains(GetType(IConvertible)) Then
+		Dim valueInterfaces As IList(Of Type) = New List(Of Type)(GetType(TValue).GetInterfaces())
+		If valueInterfaces.Contains(GetType(IConvertible)) Then
 			valuesAreSerializable = True
 		End If
 		Dim valuesAreStrings As Boolean = False
@@ -227,14 +227,14 @@ Imports System.Xml.Serialization
 		' read by another of the same type.
 		If keysAreSerializable Then
 			If valuesAreSerializable Then
-				m_mWriteXml = AddressOf mWriteXml1
-				m_mReadXml = AddressOf mReadXml1
+				m_WriteEntry = AddressOf WriteKeyAndValueAttributes
+				m_ReadEntry = AddressOf ReadKeyAndValueAttributes
 			ElseIf valuesAreStrings Then
-				m_mWriteXml = AddressOf mWriteXml2
-				m_mReadXml = AddressOf mReadXml2
+				m_WriteEntry = AddressOf WriteKeyAttributeAndText
+				m_ReadEntry = AddressOf ReadKeyAttributeAndText
 			Else
-				m_mWriteXml = AddressOf mWriteXml3
-				m_mReadXml = AddressOf mReadXml3
+				m_WriteEntry = AddressOf WriteKeyAttributeAndValueElement
+				m_ReadEntry = AddressOf ReadKeyAttributeAndValueElement
 
 				' Serializers are built once per instance and only for the layouts that use
 				' them. The unused fields stay Nothing.
@@ -242,15 +242,15 @@ Imports System.Xml.Serialization
 			End If
 		Else
 			' Create the serializers for each type
-			m_mWriteXml = AddressOf mWriteXml4
-			m_mReadXml = AddressOf mReadXml4
+			m_WriteEntry = AddressOf WriteKeyAndValueElements
+			m_ReadEntry = AddressOf ReadKeyAndValueElements
 
 			m_KeyXmlSerializer = New XmlSerializer(GetType(TKey))
 			m_ValueXmlSerializer = New XmlSerializer(GetType(TValue))
 		End If
 	End Sub
 
-	Private Sub mWriteXml1(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
+	Private Sub WriteKeyAndValueAttributes(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
 		' Write attributes for the key and value
 		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, ToXmlString(kvp.Key))
 		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_ValueAttributeName, ToXmlString(kvp.Value))
@@ -260,7 +260,7 @@ Imports System.Xml.Serialization
 	''' Reads both parts from attributes of the current item element without moving the reader.
 	''' ReadXml then steps past the item.
 	''' </summary>
-	Private Function mReadXml1(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
+	Private Function ReadKeyAndValueAttributes(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
 		Dim key As TKey
 		Dim value As TValue
 
@@ -287,7 +287,7 @@ Imports System.Xml.Serialization
 		Return New KeyValuePair(Of TKey, TValue)(key, value)
 	End Function
 
-	Private Sub mWriteXml2(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
+	Private Sub WriteKeyAttributeAndText(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
 		' Write the attribute for the key
 		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, ToXmlString(kvp.Key))
 
@@ -299,7 +299,7 @@ Imports System.Xml.Serialization
 	''' ReadString takes the item's text content as the value. An empty string value produces an
 	''' empty item, which ReadXml steps over afterwards.
 	''' </summary>
-	Private Function mReadXml2(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
+	Private Function ReadKeyAttributeAndText(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
 		Dim key As TKey
 
 		' Deserialize the key
@@ -315,24 +315,24 @@ Imports System.Xml.Serialization
 	End Function
 
 	''' <summary>
-	''' Writes a key or value in mCurrentCulture, doubles and dates at full precision.
+	''' Writes a key or value in m_Culture, doubles and dates at full precision.
 	''' </summary>
 	Private Function ToXmlString(ByVal value As Object) As String
-		If TypeOf value Is Double Then Return DirectCast(value, Double).ToString("R", mCurrentCulture)
-		If TypeOf value Is Single Then Return DirectCast(value, Single).ToString("R", mCurrentCulture)
-		If TypeOf value Is Date Then Return DirectCast(value, Date).ToString("o", mCurrentCulture)
-		Return Convert.ToString(value, mCurrentCulture)
+		If TypeOf value Is Double Then Return DirectCast(value, Double).ToString("R", m_Culture)
+		If TypeOf value Is Single Then Return DirectCast(value, Single).ToString("R", m_Culture)
+		If TypeOf value Is Date Then Return DirectCast(value, Date).ToString("o", m_Culture)
+		Return Convert.ToString(value, m_Culture)
 	End Function
 
 	''' <summary>
 	''' Reads what ToXmlString wrote; a date keeps its kind.
 	''' </summary>
 	Private Function FromXmlString(ByVal text As String, ByVal type As Type) As Object
-		If type Is GetType(Date) Then Return Date.Parse(text, mCurrentCulture, DateTimeStyles.RoundtripKind)
-		Return DirectCast(text, IConvertible).ToType(type, mCurrentCulture)
+		If type Is GetType(Date) Then Return Date.Parse(text, m_Culture, DateTimeStyles.RoundtripKind)
+		Return DirectCast(text, IConvertible).ToType(type, m_Culture)
 	End Function
 
-	Private Sub mWriteXml3(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
+	Private Sub WriteKeyAttributeAndValueElement(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
 		' Write attributes for key
 		writer.WriteAttributeString(EngineConstants.XMLDictionaryOperation_KeyAttributeName, ToXmlString(kvp.Key))
 
@@ -344,7 +344,7 @@ Imports System.Xml.Serialization
 	''' The key attribute must be read before the reader moves. Once the reader is on the
 	''' value's root element, the item's attributes are no longer current.
 	''' </summary>
-	Private Function mReadXml3(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
+	Private Function ReadKeyAttributeAndValueElement(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
 		Dim key As TKey
 		Dim value As TValue
 
@@ -366,7 +366,7 @@ Imports System.Xml.Serialization
 		Return New KeyValuePair(Of TKey, TValue)(key, value)
 	End Function
 
-	Private Sub mWriteXml4(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
+	Private Sub WriteKeyAndValueElements(ByVal writer As XmlWriter, ByVal kvp As KeyValuePair(Of TKey, TValue))
 		' Serialize key
 		writer.WriteStartElement(EngineConstants.XMLDictionaryOperation_KeyElementName)
 		m_KeyXmlSerializer.Serialize(writer, kvp.Key)
@@ -380,9 +380,9 @@ Imports System.Xml.Serialization
 
 	''' <summary>
 	''' The first Read leaves the item start tag. Key and value must appear in that order,
-	''' matching mWriteXml4, because each ReadStartElement checks the element name.
+	''' matching WriteKeyAndValueElements, because each ReadStartElement checks the element name.
 	''' </summary>
-	Private Function mReadXml4(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
+	Private Function ReadKeyAndValueElements(ByVal reader As XmlReader) As KeyValuePair(Of TKey, TValue)
 		' Move past container
 		reader.Read()
 
@@ -411,12 +411,12 @@ Imports System.Xml.Serialization
 	''' <summary>
 	''' Delegates are bound once in Setup, so the type checks are not repeated for every entry.
 	''' </summary>
-	Private m_mWriteXml As WriteEntry
-	Private m_mReadXml As ReadEntry
+	Private m_WriteEntry As WriteEntry
+	Private m_ReadEntry As ReadEntry
 	''' <summary>
 	''' The invariant culture, whatever the culture of the thread that writes or reads.
 	''' </summary>
-	Private mCurrentCulture As CultureInfo
+	Private m_Culture As CultureInfo
 
 #End Region
 
