@@ -16,8 +16,8 @@ Public Class Surety
 		ValidationCode = String.Empty
 		Keyset = String.Empty
 		Me.ValidationStatus = EnumValidationStatus.None
-		PropertyBag_Renamed = New XmlDictionary(Of String, Object)()
-		SystemPropertyBag_Renamed = New XmlDictionary(Of String, Object)()
+		m_PropertyBag = New XmlDictionary(Of String, Object)()
+		m_SystemPropertyBag = New XmlDictionary(Of String, Object)()
 		m_Properties = New List(Of SuretyProperty)()
 	End Sub
 	''' <summary>
@@ -34,15 +34,15 @@ Public Class Surety
 		Me.InstallIdentifiers.AddRange(sourceSurety.InstallIdentifiers)
 		Me.Keyset = sourceSurety.Keyset
 		Me.ValidationStatus = sourceSurety.ValidationStatus
-		Me.PropertyBag_Renamed = New XmlDictionary(Of String, Object)()
+		Me.m_PropertyBag = New XmlDictionary(Of String, Object)()
 		' Entries are re-added one by one rather than sharing the source dictionary. The
 		' values themselves are the same objects.
 		For Each kvp As KeyValuePair(Of String, Object) In sourceSurety.PropertyBag
-			Me.PropertyBag_Renamed.Add(kvp.Key, kvp.Value)
+			Me.m_PropertyBag.Add(kvp.Key, kvp.Value)
 		Next
-		Me.SystemPropertyBag_Renamed = New XmlDictionary(Of String, Object)()
+		Me.m_SystemPropertyBag = New XmlDictionary(Of String, Object)()
 		For Each kvp As KeyValuePair(Of String, Object) In sourceSurety.SystemPropertyBag
-			Me.SystemPropertyBag_Renamed.Add(kvp.Key, kvp.Value)
+			Me.m_SystemPropertyBag.Add(kvp.Key, kvp.Value)
 		Next
 		m_Properties = New List(Of SuretyProperty)()
 		' Each property goes through its own copy constructor, so editing a copied property's
@@ -283,7 +283,7 @@ Public Class Surety
 	''' </summary>
 	Public Property PropertyBag() As XmlDictionary(Of String, Object)
 		Get
-			Return PropertyBag_Renamed
+			Return m_PropertyBag
 		End Get
 		Set
 			If value Is Nothing Then
@@ -291,29 +291,29 @@ Public Class Surety
 			End If
 			' The setter fills the existing dictionary instead of replacing it, so references
 			' already handed out by the getter stay live.
-			PropertyBag_Renamed.Clear()
+			m_PropertyBag.Clear()
 			For Each kvp As KeyValuePair(Of String, Object) In value
-				PropertyBag_Renamed.Add(kvp.Key, kvp.Value)
+				m_PropertyBag.Add(kvp.Key, kvp.Value)
 			Next
 		End Set
 	End Property
-	Private PropertyBag_Renamed As XmlDictionary(Of String, Object)
+	Private m_PropertyBag As XmlDictionary(Of String, Object)
 
 	Public Property SystemPropertyBag() As XmlDictionary(Of String, Object)
 		Get
-			Return SystemPropertyBag_Renamed
+			Return m_SystemPropertyBag
 		End Get
 		Set
 			If value Is Nothing Then
 				Throw New ArgumentNullException("value")
 			End If
-			SystemPropertyBag_Renamed.Clear()
+			m_SystemPropertyBag.Clear()
 			For Each kvp As KeyValuePair(Of String, Object) In value
-				SystemPropertyBag_Renamed.Add(kvp.Key, kvp.Value)
+				m_SystemPropertyBag.Add(kvp.Key, kvp.Value)
 			Next
 		End Set
 	End Property
-	Private SystemPropertyBag_Renamed As XmlDictionary(Of String, Object)
+	Private m_SystemPropertyBag As XmlDictionary(Of String, Object)
 
 #End Region
 
@@ -321,9 +321,9 @@ Public Class Surety
 	''' The hash is applied to the passed instance before serializing, so the XML carries the
 	''' current ValidationCode. Any later change to the instance invalidates that XML.
 	''' </summary>
-	Public Shared Function SerializeSurety(surety_Renamed As Surety, password As String) As String
+	Public Shared Function SerializeSurety(surety As Surety, password As String) As String
 		Dim transferHash As New TransferObjectHasher(password)
-		transferHash.ApplyHash(surety_Renamed)
+		transferHash.ApplyHash(surety)
 
 		Dim ms As MemoryStream = Nothing
 		Dim sw As StreamWriter = Nothing
@@ -331,8 +331,8 @@ Public Class Surety
 		Try
 			ms = New MemoryStream()
 			sw = New StreamWriter(ms, System.Text.Encoding.UTF8)
-			Dim xs As New System.Xml.Serialization.XmlSerializer(surety_Renamed.[GetType]())
-			xs.Serialize(sw, surety_Renamed)
+			Dim xs As New System.Xml.Serialization.XmlSerializer(surety.[GetType]())
+			xs.Serialize(sw, surety)
 			' Flush pushes the writer's buffered bytes into the stream. Without it, ToArray
 			' can return a truncated document.
 			sw.Flush()
