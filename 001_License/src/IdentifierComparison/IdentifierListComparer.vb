@@ -1,7 +1,7 @@
 Imports License.Common
 Imports StringProvider
 
-Namespace IdentifierComparison2
+Namespace IdentifierComparison
     ''' <summary>
     ''' Exact comparison: true only when both lists have the same count and every hashed value in
     ''' otherIdentifiers also appears in identifiers.
