@@ -140,7 +140,7 @@ Public Class FrmMain
         Security.Activate()
 
     End Sub
-    Private Sub SluktoolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles Btn_sluk.Click
+    Private Sub Btn_sluk_Click(sender As Object, e As EventArgs) Handles Btn_sluk.Click
 
         blink1?.Off()
 
@@ -154,7 +154,7 @@ Public Class FrmMain
         Call Blink(0, Settings.Free.valueR, Settings.Free.valueG, Settings.Free.valueB)
 
     End Sub
-    Private Sub ButtonX1_Click(sender As Object, e As EventArgs) Handles BtnTestOptaget.Click
+    Private Sub BtnTestOptaget_Click(sender As Object, e As EventArgs) Handles BtnTestOptaget.Click
         Call Blink(0, Settings.Optaget.valueR, Settings.Optaget.valueG, Settings.Optaget.valueB)
     End Sub
     Private Sub BtnTestAway_Click(sender As Object, e As EventArgs) Handles BtnTestAway.Click
@@ -190,7 +190,7 @@ Public Class FrmMain
     ''' <remarks>
     ''' We also monitor time left on the license (if it expires soon).
     ''' </remarks>
-    Private Sub TimeChecked(sender As Object, e As EventArgs) Handles TabHome.Click
+    Private Sub TabHome_Click(sender As Object, e As EventArgs) Handles TabHome.Click
 
         UpdateInfoBox()
         Me.Refresh()
@@ -220,7 +220,7 @@ Public Class FrmMain
         If Security.IsActivated() Then
             ' Details are shown only for activation values other than 0 and 1, which are the
             ' not-activated and expired states in Form1_Shown.
-            If Not (CType(Security.IsActivateValue, Integer) = 1 Or CType(Security.IsActivateValue, Integer) = 0) Then
+            If Not (Security.IsActivateValue = 1 Or Security.IsActivateValue = 0) Then
 
 
                 With Security.GetInfo()
@@ -234,12 +234,12 @@ Public Class FrmMain
                     ' format string. {0} receives .Licenses.
                     txtLicenseType.Text = String.Format(ThreadingLanguage.GetString("LicNUMBER").Replace("¤", ""), .Licenses)
                     txtbruger.Text = .Name
-                    txtver.Text = Application.ProductVersion.ToString
+                    txtver.Text = Application.ProductVersion
                     txtstatus.Text = ThreadingLanguage.GetString("LicActive")
 
-                    Dim daysLeft As String = CStr(2 & " " & ThreadingLanguage.GetString("LicDaysLeft"))
+                    Dim daysLeft As String = 2 & " " & ThreadingLanguage.GetString("LicDaysLeft")
 
-                    If (CType(Security.IsActivateValue, Integer) = 238470) Then
+                    If (Security.IsActivateValue = Security.NeverExpires) Then
 
                         daysLeft = "Infinited"
 
@@ -271,12 +271,12 @@ Public Class FrmMain
     Private Sub Blink(ByVal id As Integer, ByVal red As Integer, ByVal green As Integer, ByVal blue As Integer)
 
         ' Detect runs on every test, so a lamp unplugged after start-up, or a lamp object not yet
-        ' made by BackgroundWorker1, gives a message instead of a call to Variablerne.PlaySound1.
+        ' made by BackgroundWorker1, gives a message instead of a call to Variablerne.BlinkLamp.
         Select Case blink1 IsNot Nothing AndAlso blink1.Detect()
 
             Case True
 
-                Variablerne.PlaySound1(id, red, green, blue)
+                Variablerne.BlinkLamp(id, red, green, blue)
 
             Case False
                 MessageBox.Show(ThreadingLanguage.GetString("NoBlink1FoundForCustomization"))
@@ -469,19 +469,18 @@ Public Class FrmMain
     ''' <summary>
     ''' Recursives the control lang.
     ''' </summary>
-    ''' <param name="r">The resourcemanager instance.</param>
-    ''' <param name="ccl">The control collection list of controls.</param>
+    ''' <param name="resources">The resourcemanager instance.</param>
+    ''' <param name="controls">The control collection list of controls.</param>
 
-    Private Shared Sub RecursiveControlLang(ByVal r As ComponentModel.ComponentResourceManager, ByVal ccl As Control.ControlCollection)
+    Private Shared Sub RecursiveControlLang(ByVal resources As ComponentModel.ComponentResourceManager, ByVal controls As Control.ControlCollection)
 
         'Fore every control in the controls collection list.
-        For Each con As Control In ccl
+        For Each con As Control In controls
 
-            Dim name As String = con.Name
             ' Resources are looked up by each control's Name, so renaming a control loses its
             ' translated values. The recursion reaches controls nested inside panels.
-            r.ApplyResources(con, name, CultureInfo.CurrentUICulture)
-            RecursiveControlLang(r, con.Controls)
+            resources.ApplyResources(con, con.Name, CultureInfo.CurrentUICulture)
+            RecursiveControlLang(resources, con.Controls)
         Next
 
     End Sub

@@ -6,7 +6,7 @@ Public Class Variablerne
     ''' <summary>
     ''' Lights lamp id in the colour for as long as it is shown.
     ''' </summary>
-    Public Shared Sub PlaySound1(ByVal id As Integer, ByVal red As Integer, ByVal green As Integer, ByVal blue As Integer)
+    Public Shared Sub BlinkLamp(ByVal id As Integer, ByVal red As Integer, ByVal green As Integer, ByVal blue As Integer)
         FrmMain.blink1.Blink(id, red, green, blue, -1)
     End Sub
 
