@@ -245,8 +245,8 @@ Partial Public NotInheritable Class Api
     ' Private helper method to perform validation of keyset filters before sending them to the server
     ' Raises exception on any validation failures
     Private Sub ValidateKeysetFilter(f As KeysetFilter)
-        ' The rules are: PKKeyset takes an Integer value with Equal or NotEqual only, and
-        ' KeysetName takes a String with any filter type. Any other field throws
+        ' The rules are: PKKeyset takes an Integer value with Equals or NotEquals only, and
+        ' Name takes a String with any filter type. Any other field throws
         ' NotImplementedException. FilterValue must not be Nothing, because GetType is called on
         ' it.
         Select Case f.FilterOn
