@@ -135,7 +135,7 @@ Public Class LicenseClientTests
   End Sub
 
   <Fact>
-  Public Sub LocalJobsNeedAValidatedSurety()
+  Public Sub LocalCallsNeedAValidatedSurety()
     Dim validator = NewValidator()
     Assert.False(validator.IsValidated)
     Assert.Throws(Of InstallKeyException)(Function() validator.LocalSuretyContent)

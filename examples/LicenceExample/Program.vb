@@ -1,5 +1,5 @@
 ''' <summary>
-''' Drives each public job of the licence library against a licence server (the stand-in refuses
+''' Drives each public operation of the licence library against a licence server (the stand-in refuses
 ''' everything) and prints what each returned or raised. Argument: the server's base address.
 ''' The keyset is the example's own, made here; it is never the program's.
 ''' </summary>
@@ -26,11 +26,11 @@ Module Program
         End Function
     End Class
 
-    Private Sub Run(job As String, action As Func(Of Object))
+    Private Sub Run(operation As String, action As Func(Of Object))
         Try
-            Console.WriteLine("{0}: {1}", job, action())
+            Console.WriteLine("{0}: {1}", operation, action())
         Catch ex As Exception
-            Console.WriteLine("{0}: raised {1}: {2}", job, ex.GetType().Name, ex.Message)
+            Console.WriteLine("{0}: raised {1}: {2}", operation, ex.GetType().Name, ex.Message)
         End Try
     End Sub
 
