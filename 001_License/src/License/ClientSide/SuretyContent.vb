@@ -58,10 +58,7 @@ Public Class SuretyContent
     ' convert the properties
     _propertyBag = New Dictionary(Of String, Object)
 
-    ' The cast requires the surety's PropertyBag to be an XmlDictionary; any other type throws
-    ' InvalidCastException.
-    For Each pair As KeyValuePair(Of String, Object) In _
-     CType(surety.PropertyBag, XmlDictionary(Of String, Object))
+    For Each pair As KeyValuePair(Of String, Object) In surety.PropertyBag
       _propertyBag.Add(pair.Key, pair.Value)
     Next
 
